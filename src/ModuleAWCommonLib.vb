@@ -44,6 +44,15 @@ Module ModuleAWCommonLib
     Public pstrAWHFTUserid As String
     Public pstrAWHFTPasswd As String
 
+    ' FTP settings from appSettings in the program's .config, one key per field
+    Public Sub InitFtp()
+        pstrAWHFTFTPBaseSite = System.Configuration.ConfigurationManager.AppSettings("pstrAWHFTFTPBaseSite")
+        pstrAWHFTFTPBaseFolder = System.Configuration.ConfigurationManager.AppSettings("pstrAWHFTFTPBaseFolder")
+        pstrAWHFTLocalBaseFolder = System.Configuration.ConfigurationManager.AppSettings("pstrAWHFTLocalBaseFolder")
+        pstrAWHFTUserid = System.Configuration.ConfigurationManager.AppSettings("pstrAWHFTUserid")
+        pstrAWHFTPasswd = System.Configuration.ConfigurationManager.AppSettings("pstrAWHFTPasswd")
+    End Sub
+
 #Region "WINAPI"
     ''' <summary>
     ''' The A aliases make these calls pass strings through the system ANSI code page, so INI text
@@ -830,7 +839,7 @@ Module ModuleAWCommonLib
         h1(68) = "gule" : h2(68) = "gwe"
         h1(69) = "gulo" : h2(69) = "gwo"
         h1(70) = "jilya" : h2(70) = "ja"
-        h1(71) = "jili" : h2(71) = "jyi"
+        h1(111) = "jili" : h2(111) = "jyi"
         h1(71) = "jilyu" : h2(71) = "ju"
         h1(72) = "jile" : h2(72) = "je"
         h1(73) = "jilyo" : h2(73) = "jo"
@@ -874,7 +883,7 @@ Module ModuleAWCommonLib
 
         ' nmax must equal the highest filled index of h1/h2, because THENKAN scans exactly 1 To
         ' nmax.
-        nmax = 110
+        nmax = 111
 
         If str = "" Then
             Return ""
@@ -1440,7 +1449,7 @@ Module ModuleAWCommonLib
         '初期化
         psuccess = True
 
-        If System.IO.File.Exists(strFolderName) Then
+        If System.IO.Directory.Exists(strFolderName) Then
             Dim dirInfo As New System.IO.DirectoryInfo(strFolderName)
 
             Try
