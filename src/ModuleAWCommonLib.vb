@@ -300,6 +300,8 @@ Module ModuleAWCommonLib
         Dim regShCmd As RegistryKey = regShell.CreateSubKey("command")
         regShCmd.SetValue("", openCommand)
         regShCmd.Close()
+        regShell.Close()
+        regName.Close()
 
         Dim regIcon As RegistryKey = Registry.ClassesRoot.CreateSubKey(name + "\DefaultIcon")
         regIcon.SetValue("", iconPath + "," + index.ToString())
@@ -466,7 +468,7 @@ Module ModuleAWCommonLib
 
         For Each ipAddress In ipAddresses
             If ipAddress.AddressFamily() = System.Net.Sockets.AddressFamily.InterNetwork Then
-                If HasString(ipAddress.ToString(), "169.") = False Then
+                If ipAddress.ToString().StartsWith("169.") = False Then
                     strIPAddress = ipAddress.ToString
                 End If
             End If
@@ -504,7 +506,7 @@ Module ModuleAWCommonLib
 
         For Each ipAddress In ipAddresses
             If ipAddress.AddressFamily() = System.Net.Sockets.AddressFamily.InterNetwork Then
-                If HasString(ipAddress.ToString(), "169.") = False Then
+                If ipAddress.ToString().StartsWith("169.") = False Then
                     IPAddress1 = ipAddress.ToString
                 End If
             End If
@@ -826,8 +828,8 @@ Module ModuleAWCommonLib
         h1(55) = "rilyu" : h2(55) = "ryu"
         h1(56) = "rile" : h2(56) = "rye"
         h1(57) = "rilyo" : h2(57) = "ryo"
-        h1(58) = "uli" : h2(58) = "wi"
-        h1(59) = "ule" : h2(59) = "we"
+        h1(58) = "kuli" : h2(58) = "qwi"
+        h1(59) = "kule" : h2(59) = "qwe"
         h1(60) = "gilya" : h2(60) = "gya"
         h1(61) = "gili" : h2(61) = "gyi"
         h1(62) = "gilyu" : h2(62) = "gyu"
@@ -868,7 +870,7 @@ Module ModuleAWCommonLib
         h1(96) = "pilyu" : h2(96) = "pyu"
         h1(97) = "pile" : h2(97) = "pye"
         h1(98) = "pilyo" : h2(98) = "pyo"
-        h1(99) = "ulo" : h2(99) = "who"
+        h1(99) = "kulo" : h2(99) = "qwo"
         h1(100) = "vila" : h2(100) = "va"
         h1(101) = "vili" : h2(101) = "vi"
         h1(102) = "vilu" : h2(102) = "vu"
@@ -876,10 +878,10 @@ Module ModuleAWCommonLib
         h1(104) = "vilo" : h2(104) = "vo"
         h1(105) = "ile" : h2(105) = "ye"
         h1(106) = "kula" : h2(106) = "qwa"
-        h1(107) = "kuli" : h2(107) = "qwi"
+        h1(107) = "uli" : h2(107) = "wi"
         h1(108) = "kulu" : h2(108) = "qwu"
-        h1(109) = "kule" : h2(109) = "qwe"
-        h1(110) = "kulo" : h2(110) = "qwo"
+        h1(109) = "ule" : h2(109) = "we"
+        h1(110) = "ulo" : h2(110) = "who"
 
         ' nmax must equal the highest filled index of h1/h2, because THENKAN scans exactly 1 To
         ' nmax.
@@ -925,7 +927,7 @@ Module ModuleAWCommonLib
             cou = cou + 1
             ' Entries are applied in index order and each replaces only its first occurrence in a
             ' pass, so an earlier pattern can consume text a later one would match. For example,
-            ' "tsuli" (17) is rewritten before "uli" (58) can match inside it, which is why a new
+            ' "tsuli" (17) is rewritten before "uli" (107) can match inside it, which is why a new
             ' entry's position matters.
             For i = 1 To nmax
                 pos = InStr(bef, h1(i), vbBinaryCompare)
@@ -1012,7 +1014,7 @@ Module ModuleAWCommonLib
         Dim pname As String = ""
         If UBound(sargs) > 0 Then
             For i = 1 To UBound(sargs)
-                pname &= " " & sargs(i)
+                pname &= " """ & sargs(i) & """"
             Next
         End If
 
@@ -1048,7 +1050,7 @@ Module ModuleAWCommonLib
     Public Function GetExtApPath(ByVal fpath As String) As String
         Dim extension As String = System.IO.Path.GetExtension(fpath)
 
-        If extension.Substring(0, 1) <> "." Then
+        If Not extension.StartsWith(".") Then
             extension = "." + extension
         End If
 
@@ -1133,7 +1135,7 @@ Module ModuleAWCommonLib
 
         '------------------------------------------------------------------------------
         '画面表示用
-        If strLocalFile.IndexOf(":") <> 0 Then
+        If strLocalFile.IndexOf(":") <> -1 Then
             strLocalFilename = strLocalFile
         Else
             strLocalFilename = pstrAWHFTLocalBaseFolder & strLocalFile
@@ -1239,7 +1241,7 @@ Module ModuleAWCommonLib
             strDownloadFile = pstrAWHFTFTPBaseSite & pstrAWHFTFTPBaseFolder & strFtpDownloadFile
         End If
 
-        If strLocalFile.IndexOf(":") <> 0 Then
+        If strLocalFile.IndexOf(":") <> -1 Then
             strLocalFilename = strLocalFile
         Else
             strLocalFilename = pstrAWHFTLocalBaseFolder & strLocalFile
@@ -1358,6 +1360,7 @@ Module ModuleAWCommonLib
             res.Close()
 
         Catch ex As Exception
+            Return ""
         End Try
 
         Return strFTPNewName

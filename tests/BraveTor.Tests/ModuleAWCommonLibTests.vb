@@ -86,6 +86,7 @@ Public Class ModuleAWCommonLibTests
         DelExtRelation(extension)
         Assert.Equal("", GetExtApPath("/tmp/file" & extension))
         Assert.Null(Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(extension))
+        Assert.Equal("", GetExtApPath("/tmp/file"))
     End Sub
 
     <Fact>
@@ -121,6 +122,12 @@ Public Class ModuleAWCommonLibTests
         Dim downloaded = Path.Combine(local, "down.bin")
         FtpFileDownload("box/moved.bin", downloaded)
         Assert.Equal(data, File.ReadAllBytes(downloaded))
+
+        ' A name without a drive is taken from and written to the local base folder
+        pstrAWHFTLocalBaseFolder = FolderNameAddYenmark(local)
+        FtpFileUpload("box/relative.bin", "up.bin")
+        FtpFileDownload("box/relative.bin", "relative.bin")
+        Assert.Equal(data, File.ReadAllBytes(Path.Combine(local, "relative.bin")))
 
         Dim port = FtpServerFixture.FreePort()
         Using http = FtpServerFixture.StartServer(port, "-m http.server " & port & " --bind 127.0.0.1 --directory " & local)
