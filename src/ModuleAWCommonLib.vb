@@ -284,9 +284,6 @@ Module ModuleAWCommonLib
             iconPath = IconFullPath
         End If
 
-        Dim user As String = System.Environment.UserDomainName + "\" + System.Environment.UserName
-        Dim rs As New System.Security.AccessControl.RegistrySecurity()
-
         Dim regExt As RegistryKey = Registry.ClassesRoot.CreateSubKey(extension)
         regExt.SetValue("", name)
         regExt.Close()
@@ -959,7 +956,7 @@ Module ModuleAWCommonLib
     End Function
     '清音　⇒　ヴ
     Public Function VIHENKAN(ByVal str As String) As String
-        Dim bef, aft As String
+        Dim bef As String
         Dim pos As Integer
         Do
             pos = InStr(pos + 1, str, "う゛", vbBinaryCompare)
@@ -974,7 +971,7 @@ Module ModuleAWCommonLib
     End Function
     'nn ⇒ n
     Public Function NHENKAN(ByVal str As String) As String
-        Dim bef, aft As String
+        Dim bef As String
         Dim pos, intLen As Integer
         Dim p As Integer
 
@@ -1544,7 +1541,6 @@ Module ModuleAWCommonLib
 
     'Add時の重複テキストを除く,除いた時は重複した選択text（SelectedIndex）を移動するか？
     Public Sub ComboLastUseFirst(ObjName As ComboBox)
-        Dim IntBox As Int64
         Dim StrBoxText As String
 
         'Listからの使用なら
@@ -1565,7 +1561,6 @@ Module ModuleAWCommonLib
 
     'Add時の重複テキストがあるか否かをcheck
     Public Function ComboAddCheckOk(ObjName As ComboBox, StrAddText As String) As Boolean
-        Dim IntBox As Int64
         Dim BoolReturns As Boolean
         BoolReturns = True
         'コンボボックスにテキストが既にある時は先頭の前に追加する時は後ろから前の順番に移動する
@@ -1628,7 +1623,6 @@ Module ModuleAWCommonLib
     Public Sub WipeOutFormWide2Center(frmObj As Form)
         Const ConOrgMax As Long = 30
         Dim ConFadeOpacity As Long = 10
-        Dim ConFadeWideCenter As Double = 1.3
         Dim intLoop As Long
         Dim objWidth As Long
         Dim objHeight As Long
@@ -1637,9 +1631,6 @@ Module ModuleAWCommonLib
         Dim intOrgMax As Long
         Dim WidthCenter As Long
         Dim HeightCenter As Long
-        Dim lngLoop As Long
-        Dim PosLeft As Long
-        Dim PosTop As Long
 
         objOrgX = frmObj.Left
         objWidth = frmObj.Width
@@ -1689,9 +1680,6 @@ Module ModuleAWCommonLib
         Dim intOrgMax As Long
         Dim WidthCenter As Long
         Dim HeightCenter As Long
-        Dim lngLoop As Long
-        Dim PosLeft As Long
-        Dim PosTop As Long
 
 
         objOrgX = frmObj.Left
