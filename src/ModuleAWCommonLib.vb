@@ -327,8 +327,6 @@ Module ModuleAWCommonLib
 
         If strFname = "" Then
             strFname = My.Application.Info.DirectoryPath & "\" & My.Application.Info.AssemblyName & ".log"
-        Else
-            strFname = strFname
         End If
 
         sw = New StreamWriter(strFname, True)
@@ -528,7 +526,7 @@ Module ModuleAWCommonLib
                     Continue For
                 End If
 
-                If HasString((ni.Name), "Emulator") Then
+                If HasString(ni.Name, "Emulator") Then
                     Continue For
                 End If
 
@@ -1067,7 +1065,7 @@ Module ModuleAWCommonLib
                 objSub = Registry.CurrentUser.OpenSubKey(String.Format("Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\{0}\OpenWithList", extension))
 
                 If objSub IsNot Nothing Then
-                    Dim strMenuList As String = (CType(objSub.GetValue("MRUList"), String))
+                    Dim strMenuList As String = CType(objSub.GetValue("MRUList"), String)
 
                     ' The first letter of MRUList names the value holding the most recently used
                     ' program.
@@ -1249,7 +1247,7 @@ Module ModuleAWCommonLib
 
         ftpReq = CType(System.Net.WebRequest.Create(strUri), System.Net.FtpWebRequest)
         ftpReq.Credentials = New System.Net.NetworkCredential(pstrAWHFTUserid, pstrAWHFTPasswd) '認証情報セット
-        ftpReq.Method = "RETR"
+        ftpReq.Method = System.Net.WebRequestMethods.Ftp.DownloadFile
         ftpReq.KeepAlive = False '接続に成功したら切断する
         ftpReq.UseBinary = blnBinaryMode
         ftpReq.UsePassive = False 'パッシブモードを無効にする
@@ -1478,49 +1476,37 @@ Module ModuleAWCommonLib
     '作成日timestamp
     Public Function GetFileTimeStampCreate(strFileName As String) As String
         Dim boxDT As DateTime = IO.File.GetCreationTime(strFileName)
-        Dim strYYYYMMDD As String
-        strYYYYMMDD = Format(boxDT, "yyyyMMdd")
-        Return strYYYYMMDD
+        Return Format(boxDT, "yyyyMMdd")
     End Function
 
     '更新日timestamp
     Public Function GetFileTimeStampUpdate(strFileName As String) As String
         Dim boxDT As DateTime = IO.File.GetLastWriteTime(strFileName)
-        Dim strYYYYMMDD As String
-        strYYYYMMDD = Format(boxDT, "yyyyMMdd")
-        Return strYYYYMMDD
+        Return Format(boxDT, "yyyyMMdd")
     End Function
 
     'アクセス日timestamp
     Public Function GetFileTimeStampAccessed(strFileName As String) As String
         Dim boxDT As DateTime = IO.File.GetLastAccessTime(strFileName)
-        Dim strYYYYMMDD As String
-        strYYYYMMDD = Format(boxDT, "yyyyMMdd")
-        Return strYYYYMMDD
+        Return Format(boxDT, "yyyyMMdd")
     End Function
 
     '作成日timestamp YYYYMMDDHHMMSS
     Public Function GetFileTimeStampCreateDT(strFileName As String) As String
         Dim boxDT As DateTime = IO.File.GetCreationTime(strFileName)
-        Dim strYYYYMMDD As String
-        strYYYYMMDD = Format(boxDT, "yyyyMMddHHmmss")
-        Return strYYYYMMDD
+        Return Format(boxDT, "yyyyMMddHHmmss")
     End Function
 
     '更新日timestamp YYYYMMDDHHMMSS
     Public Function GetFileTimeStampUpdateDT(strFileName As String) As String
         Dim boxDT As DateTime = IO.File.GetLastWriteTime(strFileName)
-        Dim strYYYYMMDD As String
-        strYYYYMMDD = Format(boxDT, "yyyyMMddHHmmss")
-        Return strYYYYMMDD
+        Return Format(boxDT, "yyyyMMddHHmmss")
     End Function
 
     'アクセス日timestamp YYYYMMDDHHMMSS
     Public Function GetFileTimeStampAccessedDT(strFileName As String) As String
         Dim boxDT As DateTime = IO.File.GetLastAccessTime(strFileName)
-        Dim strYYYYMMDD As String
-        strYYYYMMDD = Format(boxDT, "yyyyMMddHHmmss")
-        Return strYYYYMMDD
+        Return Format(boxDT, "yyyyMMddHHmmss")
     End Function
 
     'CombBoxの先頭にStrAdd追加する
