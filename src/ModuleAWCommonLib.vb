@@ -337,7 +337,7 @@ Module ModuleAWCommonLib
     End Sub
 
     ' ini profile read
-    Public Function ReadProfile(ByVal strMName As String, ByVal strSName As String, ByVal strDefualt As String, ByVal strFname As String) As String
+    Public Function ReadProfile(ByVal strMName As String, ByVal strSName As String, ByVal strDefault As String, ByVal strFname As String) As String
         On Error Resume Next
 
         Dim rc As Long
@@ -353,7 +353,7 @@ Module ModuleAWCommonLib
             strPFvalue = strFname
         End If
 
-        rc = GetPrivateProfileString(strMName, strSName, strDefualt, outstring, lngLen, strPFvalue)
+        rc = GetPrivateProfileString(strMName, strSName, strDefault, outstring, lngLen, strPFvalue)
 
         If outstring <> "" Then
             outstring = Left(outstring, InStr(outstring, Chr(0)) - 1)
@@ -361,7 +361,7 @@ Module ModuleAWCommonLib
 
         ' Passing READPROFILE_MSGNOTHING as the default turns a missing key into a readable
         ' message naming the file, section and key, instead of returning the sentinel itself.
-        If outstring = READPROFILE_MSGNOTHING And strDefualt = READPROFILE_MSGNOTHING Then
+        If outstring = READPROFILE_MSGNOTHING And strDefault = READPROFILE_MSGNOTHING Then
             ReadProfile = "Message is nothing." & vbCr & vbCr + strPFvalue & vbCr & "[" & strMName & "]" & vbCr & strSName & "=""""" 'メッセージなし
         Else
             ReadProfile = outstring
@@ -452,8 +452,8 @@ Module ModuleAWCommonLib
     Public Function GetHostNameToIPAddress(ByVal strHostName As String) As String
         ' 指定されたホストのIPアドレスを取得する
         ' IPアドレスは複数存在する場合があるので、配列で取得される
-        Dim hostEntry2 As System.Net.IPHostEntry = System.Net.Dns.GetHostEntry(strHostName)
-        Dim ipAddresses As System.Net.IPAddress() = hostEntry2.AddressList()
+        Dim hostEntry As System.Net.IPHostEntry = System.Net.Dns.GetHostEntry(strHostName)
+        Dim ipAddresses As System.Net.IPAddress() = hostEntry.AddressList()
         Dim ipAddress As System.Net.IPAddress
         Dim strIPAddress As String
 
@@ -477,15 +477,15 @@ Module ModuleAWCommonLib
         On Error Resume Next
         Dim interfaces As System.Net.NetworkInformation.NetworkInterface()
         Dim match_address As Boolean
-        Dim MacAddress1 As String
+        Dim strMacAddress As String
 
         Dim hostEntry As System.Net.IPHostEntry = System.Net.Dns.GetHostEntry(strHostName)
         Dim ipAddresses As System.Net.IPAddress()
-        Dim IPAddress1 As String
+        Dim strIPAddress As String
 
         ipAddresses = hostEntry.AddressList()
 
-        IPAddress1 = ""
+        strIPAddress = ""
 
         Console.WriteLine("================================================================== start")
 
@@ -502,7 +502,7 @@ Module ModuleAWCommonLib
         For Each ipAddress In ipAddresses
             If ipAddress.AddressFamily() = System.Net.Sockets.AddressFamily.InterNetwork Then
                 If ipAddress.ToString().StartsWith("169.") = False Then
-                    IPAddress1 = ipAddress.ToString
+                    strIPAddress = ipAddress.ToString
                 End If
             End If
         Next
@@ -514,11 +514,11 @@ Module ModuleAWCommonLib
         interfaces = System.Net.NetworkInformation.NetworkInterface.GetAllNetworkInterfaces()
 
         match_address = False
-        MacAddress1 = ""
+        strMacAddress = ""
 
-        If IPAddress1 <> "" Then
+        If strIPAddress <> "" Then
             Console.WriteLine("==================================================================")
-            Console.WriteLine(IPAddress1)
+            Console.WriteLine(strIPAddress)
             'すべてのネットワークインターフェイスを調べる
             For Each ni In interfaces
                 '動作不能なインターフェイスは除外する
@@ -540,14 +540,14 @@ Module ModuleAWCommonLib
                     'IPV4の出力
                     If unicastIPInfo.Address.AddressFamily = System.Net.Sockets.AddressFamily.InterNetwork Then
                         Console.WriteLine(unicastIPInfo.Address.ToString)
-                        If unicastIPInfo.Address.ToString = IPAddress1 Then
+                        If unicastIPInfo.Address.ToString = strIPAddress Then
                             match_address = True
                         End If
                     End If
                     'IPV6の出力
                     If unicastIPInfo.Address.AddressFamily = System.Net.Sockets.AddressFamily.InterNetworkV6 Then
                         Console.WriteLine(unicastIPInfo.Address.ToString)
-                        If unicastIPInfo.Address.ToString = IPAddress1 Then
+                        If unicastIPInfo.Address.ToString = strIPAddress Then
                             match_address = True
                         End If
                     End If
@@ -567,20 +567,20 @@ Module ModuleAWCommonLib
                 Console.WriteLine(pa.ToString)
 
                 ' match_address is set while scanning this interface's own addresses and is never
-                ' reset. MacAddress1 is filled only once, so the result is the MAC of the first
+                ' reset. strMacAddress is filled only once, so the result is the MAC of the first
                 ' matching interface.
                 If match_address = True Then
-                    If MacAddress1 = "" Then
-                        MacAddress1 = pa.ToString
+                    If strMacAddress = "" Then
+                        strMacAddress = pa.ToString
                     End If
                 End If
             Next
         End If
 
-        If MacAddress1 = "" Then
+        If strMacAddress = "" Then
             GetHostNameToMacAddress = ""
         Else
-            GetHostNameToMacAddress = MacAddress1
+            GetHostNameToMacAddress = strMacAddress
         End If
     End Function
 
@@ -629,7 +629,7 @@ Module ModuleAWCommonLib
     ''' reports NERR_Success.
     ''' </summary>
     Public Function MakeShareFolder(ByVal strShareName As String, ByVal strShareComment As String, ByVal strShareFolder As String) As Boolean
-        Dim ghname, gh2, gh3, gh4 As System.Runtime.InteropServices.GCHandle
+        Dim ghname, ghremark, ghpath, ghpasswd As System.Runtime.InteropServices.GCHandle
         Dim rtn, rtn_e As Integer
         Dim pBox As Boolean
         Dim bStructure As SHARE_INFO_2
@@ -642,14 +642,14 @@ Module ModuleAWCommonLib
         ghname = System.Runtime.InteropServices.GCHandle.Alloc(strShareName, System.Runtime.InteropServices.GCHandleType.Pinned)
         bStructure.shi2_netname = ghname.AddrOfPinnedObject().ToInt32
         bStructure.shi2_type = STYPE_DISKTREE
-        gh2 = System.Runtime.InteropServices.GCHandle.Alloc(strShareComment, System.Runtime.InteropServices.GCHandleType.Pinned)
-        bStructure.shi2_remark = gh2.AddrOfPinnedObject().ToInt32
+        ghremark = System.Runtime.InteropServices.GCHandle.Alloc(strShareComment, System.Runtime.InteropServices.GCHandleType.Pinned)
+        bStructure.shi2_remark = ghremark.AddrOfPinnedObject().ToInt32
         ' -1 means no limit on concurrent connections.
         bStructure.shi2_max_uses = -1
-        gh3 = System.Runtime.InteropServices.GCHandle.Alloc(strShareFolder, System.Runtime.InteropServices.GCHandleType.Pinned)
-        bStructure.shi2_path = gh3.AddrOfPinnedObject().ToInt32
-        gh4 = System.Runtime.InteropServices.GCHandle.Alloc("", System.Runtime.InteropServices.GCHandleType.Pinned)
-        bStructure.shi2_passwd = gh4.AddrOfPinnedObject().ToInt32
+        ghpath = System.Runtime.InteropServices.GCHandle.Alloc(strShareFolder, System.Runtime.InteropServices.GCHandleType.Pinned)
+        bStructure.shi2_path = ghpath.AddrOfPinnedObject().ToInt32
+        ghpasswd = System.Runtime.InteropServices.GCHandle.Alloc("", System.Runtime.InteropServices.GCHandleType.Pinned)
+        bStructure.shi2_passwd = ghpasswd.AddrOfPinnedObject().ToInt32
         bStructure.shi2_permissions = 0
         bStructure.shi2_current_uses = 0
 
@@ -662,16 +662,16 @@ Module ModuleAWCommonLib
 
         '解放
         ghname.Free()
-        gh2.Free()
-        gh3.Free()
-        gh4.Free()
+        ghremark.Free()
+        ghpath.Free()
+        ghpasswd.Free()
 
         Return pBox
     End Function
 
     'カタカナ　⇒　ローマ字 
     Public Function Hiragana2Romaji(ByVal str As String, ByVal size As String, ByVal op As Integer) As String
-        Dim str1, str2, strChar, rdata As String
+        Dim strKana, strWork, strChar, rdata As String
         Dim i, pos As Integer
         Dim hdata(100) As String
 
@@ -757,12 +757,12 @@ Module ModuleAWCommonLib
         hdata(80) = "wo"
         hdata(81) = "vi"
 
-        ' The position of each character in str1 must equal its index in hdata (あ=1 through ヴ=81).
+        ' The position of each character in strKana must equal its index in hdata (あ=1 through ヴ=81).
         ' Inserting a character here without shifting hdata the same way garbles every later
         ' syllable.
-        str1 = "あいうえおかきくけこさしすせそたちつてとなにぬねのはひふへほ"
-        str1 = str1 & "まみむめもやゆよらりるれろわんぁぃぅぇぉゃゅょっ"
-        str1 = str1 & "ぱぴぷぺぽがぎぐげござじずぜぞだぢづでどばびぶべぼをヴ"
+        strKana = "あいうえおかきくけこさしすせそたちつてとなにぬねのはひふへほ"
+        strKana = strKana & "まみむめもやゆよらりるれろわんぁぃぅぇぉゃゅょっ"
+        strKana = strKana & "ぱぴぷぺぽがぎぐげござじずぜぞだぢづでどばびぶべぼをヴ"
 
         ' h1 and h2 are module-level and rebuilt on every call. THENKAN reads them together with
         ' nmax, so THENKAN called before any Hiragana2Romaji call has an empty table.
@@ -885,11 +885,11 @@ Module ModuleAWCommonLib
         If str = "" Then
             Return ""
         Else
-            str2 = VIHENKAN(str)
+            strWork = VIHENKAN(str)
             rdata = ""
-            For i = 1 To Len(str2)
-                strChar = Mid(str2, i, 1)
-                pos = InStr(str1, strChar, vbBinaryCompare)
+            For i = 1 To Len(strWork)
+                strChar = Mid(strWork, i, 1)
+                pos = InStr(strKana, strChar, vbBinaryCompare)
                 If pos > 0 Then
                     rdata = rdata & hdata(pos)
                 End If
@@ -1222,7 +1222,7 @@ Module ModuleAWCommonLib
         Dim szData As Integer
         Dim szAllData As Long = 0
         Dim strDownloadFile As String
-        Dim strUri As System.Uri
+        Dim objUri As System.Uri
         Dim strLocalFilename As String
 
         '------------------------------------------------------------------------------
@@ -1243,9 +1243,9 @@ Module ModuleAWCommonLib
         End If
         '------------------------------------------------------------------------------
 
-        strUri = New System.Uri(strDownloadFile)
+        objUri = New System.Uri(strDownloadFile)
 
-        ftpReq = CType(System.Net.WebRequest.Create(strUri), System.Net.FtpWebRequest)
+        ftpReq = CType(System.Net.WebRequest.Create(objUri), System.Net.FtpWebRequest)
         ftpReq.Credentials = New System.Net.NetworkCredential(pstrAWHFTUserid, pstrAWHFTPasswd) '認証情報セット
         ftpReq.Method = System.Net.WebRequestMethods.Ftp.DownloadFile
         ftpReq.KeepAlive = False '接続に成功したら切断する
